@@ -70,7 +70,7 @@ Public Class frmMain
         End If
 
         ' The combo text is the key into htOU2DN, so text not found there looks up Nothing.
-        strUsers = Get_Users(htOU2DN(cbxOUs.Text), "DN")
+        strUsers = Get_Users(strDomain & "/" & htOU2DN(cbxOUs.Text), "DN")
         iX = 0
         For Each strTestUser In strUsers
             Progress(strUsers.Length, iX)

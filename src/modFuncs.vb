@@ -297,7 +297,7 @@ Module modFuncs
     ''' </summary>
     Public Function GroupAddUser(ByVal strGroup As String, ByVal strUser As String)
         Dim strReturnVal As Integer = 0
-        Dim oGroupEntry As New DirectoryEntry("LDAP://" & strGroup)
+        Dim oGroupEntry As New DirectoryEntry("LDAP://" & frmMain.strDomain & "/" & strGroup)
         oGroupEntry.Properties("member").Add(strUser)
 
         Try
