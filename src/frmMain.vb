@@ -64,8 +64,7 @@ Public Class frmMain
         'Get domain if we have not already
         If strDomain.IndexOf(".") = -1 Then
             ' A name without a dot is not fully qualified, so the domain comes from the chosen
-            ' group's entry. This also covers Populate Group pressed before Show Groups, while
-            ' strDomain is still empty.
+            ' group's entry.
             strDomain = GetDomain(htGroup2DN(cbxGroups.Text))
         End If
 
@@ -94,6 +93,10 @@ Public Class frmMain
     End Sub
 
     Private Sub btnPopulateGroup_Click(sender As Object, e As EventArgs) Handles btnPopulateGroup.Click
-        OU2Group()
+        If htOU2DN.ContainsKey(cbxOUs.Text) And htGroup2DN.ContainsKey(cbxGroups.Text) Then
+            OU2Group()
+        Else
+            MsgBox("Please pick an OU and a group from the lists!")
+        End If
     End Sub
 End Class

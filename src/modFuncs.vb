@@ -5,17 +5,10 @@ Module modFuncs
     ''' Moves frmMain.pbMain along for a loop of iMax steps, of which iCur is the current one.
     ''' </summary>
     Public Sub Progress(ByVal iMax As Integer, ByVal iCur As Integer)
-        Dim c As Integer = 0
-        ' c is iMax / 100 rounded to an integer. For example, iMax 500 gives c = 5, so iCur 10
-        ' sets the bar to 50.
-        c = iMax / 100
-
             frmMain.pbMain.Maximum = iMax
-            If frmMain.pbMain.Value < 100 Then
-                frmMain.pbMain.Value = iCur * CInt(c)
-            End If
+            frmMain.pbMain.Value = iCur
 
-            ' On the last step the bar is set to its maximum, whatever the scaled value was.
+            ' On the last step the bar is set to its maximum.
             If (iMax = iCur) Then
                 frmMain.pbMain.Value = iMax
             End If
@@ -49,9 +42,9 @@ Module modFuncs
         oSearcher.PropertiesToLoad.Remove("ADsPath")
         oSearcher.Filter = "(&(objectClass=group))"
 
-        results = oSearcher.FindAll()
         strGroupList = ""
         Try
+            results = oSearcher.FindAll()
             counter = 0
             For Each result In results
                 Dim sName As String = result.Properties("sAMAccountName")(0)
@@ -60,24 +53,27 @@ Module modFuncs
                 strGroupList = strGroupList + sName + ","
                 counter = counter + 1
             Next 'result
+            results.Dispose()
 
         Catch e As Exception
             MsgBox("An error has occurred! could not get groups!" + vbNewLine + "Error: " + e.Message)
         End Try
+        oSearcher.Dispose()
+        oEntry.Dispose()
 
         ' Removes the comma left after the last name.
-        If strGroupList.LastIndexOf(",") = strGroupList.Length - 1 Then
+        If strGroupList.EndsWith(",") Then
             strGroupList = strGroupList.Substring(0, strGroupList.Length - 1)
         End If
         Return strGroupList
     End Function
 
     ''' <summary>
-    ''' Any strReturnType other than "username" returns distinguished names. The array stays Nothing
+    ''' Any strReturnType other than "username" returns distinguished names. The array is empty
     ''' when no user matches.
     ''' </summary>
     Public Function Get_Users(ByVal strDDomainName As String, Optional ByVal strReturnType As String = "username") As String()
-        Dim strUsers() As String
+        Dim strUsers() As String = {}
         Dim searchstring As String
         Dim oEntry As New DirectoryEntry("LDAP://" + Trim(strDDomainName))
         Dim oSearcher As New DirectorySearcher(oEntry)
@@ -91,11 +87,12 @@ Module modFuncs
         bSubFolders = True
         searchstring = ""
 
-        ' With bUseEmail set, only users that have a mail attribute are listed.
+        ' With bUseEmail set, only users that have a mail attribute are listed. Computer objects
+        ' are of class user too, so they are left out.
         If frmMain.bUseEmail Then
-            searchstring = "(&(objectClass=user)(mail=*))"
+            searchstring = "(&(objectClass=user)(!(objectClass=computer))(mail=*))"
         Else
-            searchstring = "(&(objectClass=user))"
+            searchstring = "(&(objectClass=user)(!(objectClass=computer)))"
         End If
 
 
@@ -106,9 +103,8 @@ Module modFuncs
         oSearcher.PropertiesToLoad.Remove("ADsPath")
         oSearcher.Filter = searchstring
 
-        results = oSearcher.FindAll()
-
         Try
+            results = oSearcher.FindAll()
             counter = 0
             For Each result In results
                 Dim sName As String
@@ -124,10 +120,13 @@ Module modFuncs
                 strUsers(counter) = sName
                 counter = counter + 1
             Next 'result
+            results.Dispose()
 
         Catch e As Exception
             MsgBox("An error has occurred! could not get groups!" + vbNewLine + "Error: " + e.Message)
         End Try
+        oSearcher.Dispose()
+        oEntry.Dispose()
 
         Return strUsers
     End Function
@@ -150,9 +149,9 @@ Module modFuncs
         oSearcher.PropertiesToLoad.Remove("ADsPath")
         oSearcher.Filter = "(&(objectClass=organizationalUnit))"
 
-        results = oSearcher.FindAll()
         strGroupList = ""
         Try
+            results = oSearcher.FindAll()
             Dim strTempOU As String
             Dim strReadableOU As String
             strTempOU = ""
@@ -166,12 +165,15 @@ Module modFuncs
                     strGroupList = strGroupList + strReadableOU + ","
                 End If
             Next 'result
+            results.Dispose()
 
         Catch e As Exception
             MsgBox("An error has occurred! could not get OUs!" + vbNewLine + "Error: " + e.Message)
         End Try
+        oSearcher.Dispose()
+        oEntry.Dispose()
 
-        If strGroupList.LastIndexOf(",") = strGroupList.Length - 1 Then
+        If strGroupList.EndsWith(",") Then
             strGroupList = strGroupList.Substring(0, strGroupList.Length - 1)
         End If
         Return strGroupList
@@ -308,6 +310,7 @@ Module modFuncs
         Catch e As Exception
 
         End Try
+        oGroupEntry.Dispose()
         Return strReturnVal
     End Function
 

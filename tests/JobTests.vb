@@ -36,8 +36,11 @@ Public Class JobTests
                                  Next
                              End Sub
         tmr.Start()
-        btn.PerformClick()
-        tmr.Stop()
+        Try
+            btn.PerformClick()
+        Finally
+            tmr.Stop()
+        End Try
         Return strMessage
     End Function
 
@@ -70,6 +73,12 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub ShowGroupsWithAnUnreachableDomainReportsTheError()
+        frm.txtbxDomain.Text = "nosuch.local"
+        Assert.StartsWith("An error has occurred! could not get groups!", ClickAndCloseMessage(frm.btnShowGroups))
+    End Sub
+
+    <Fact>
     Public Sub PopulateGroupAddsEveryUserUnderTheOU()
         ShowGroups(False)
         frm.cbxOUs.Text = "Staff"
@@ -78,6 +87,23 @@ Public Class JobTests
         Assert.Equal({"CN=ANN LEE,OU=SALES,OU=STAFF,DC=CORP,DC=LOCAL", "CN=BOB COLE,OU=SALES,OU=STAFF,DC=CORP,DC=LOCAL", "CN=CARA DIAZ,OU=STAFF,DC=CORP,DC=LOCAL"}, Members("AllStaff"))
         ' Users already in the group fail to commit and are not counted.
         Assert.Equal("DONE - Added 0 users to group!", ClickAndCloseMessage(frm.btnPopulateGroup))
+        ' An OU that holds no users adds none.
+        frm.cbxOUs.Text = "Groups"
+        Assert.Equal("DONE - Added 0 users to group!", ClickAndCloseMessage(frm.btnPopulateGroup))
+    End Sub
+
+    <Fact>
+    Public Sub PopulateGroupWithoutAListedOUAndGroupAsksForThem()
+        ' As before Show Groups: no domain and nothing picked.
+        frmMain.strDomain = ""
+        frm.cbxOUs.Text = ""
+        frm.cbxGroups.Text = ""
+        Assert.Equal("Please pick an OU and a group from the lists!", ClickAndCloseMessage(frm.btnPopulateGroup))
+        ' A group but no OU: no user of the domain is added.
+        ShowGroups(False)
+        frm.cbxGroups.Text = "AllStaff"
+        Assert.Equal("Please pick an OU and a group from the lists!", ClickAndCloseMessage(frm.btnPopulateGroup))
+        Assert.Empty(Members("AllStaff"))
     End Sub
 
     <Fact>
