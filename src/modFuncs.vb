@@ -72,10 +72,10 @@ Module modFuncs
     ''' Any strReturnType other than "username" returns distinguished names. The array is empty
     ''' when no user matches.
     ''' </summary>
-    Public Function Get_Users(ByVal strDDomainName As String, Optional ByVal strReturnType As String = "username") As String()
+    Public Function Get_Users(ByVal strDomainName As String, Optional ByVal strReturnType As String = "username") As String()
         Dim strUsers() As String = {}
         Dim searchstring As String
-        Dim oEntry As New DirectoryEntry("LDAP://" + Trim(strDDomainName))
+        Dim oEntry As New DirectoryEntry("LDAP://" + Trim(strDomainName))
         Dim oSearcher As New DirectorySearcher(oEntry)
         Dim result As SearchResult
         Dim results As SearchResultCollection
@@ -141,7 +141,7 @@ Module modFuncs
         oData = New Object
         Dim dcColumns(1) As DataColumn
         Dim bSubFolders As Boolean
-        Dim strGroupList As String = ""
+        Dim strOUList As String = ""
         bSubFolders = True
 
         oSearcher.PropertiesToLoad.Add("member")
@@ -149,7 +149,7 @@ Module modFuncs
         oSearcher.PropertiesToLoad.Remove("ADsPath")
         oSearcher.Filter = "(&(objectClass=organizationalUnit))"
 
-        strGroupList = ""
+        strOUList = ""
         Try
             results = oSearcher.FindAll()
             Dim strTempOU As String
@@ -162,7 +162,7 @@ Module modFuncs
                 If strTempOU.IndexOf("OU=") <> -1 Then
                     strReadableOU = ConvertDomain(strTempOU)
                     frmMain.htOU2DN(strReadableOU) = strTempOU
-                    strGroupList = strGroupList + strReadableOU + ","
+                    strOUList = strOUList + strReadableOU + ","
                 End If
             Next 'result
             results.Dispose()
@@ -173,10 +173,10 @@ Module modFuncs
         oSearcher.Dispose()
         oEntry.Dispose()
 
-        If strGroupList.EndsWith(",") Then
-            strGroupList = strGroupList.Substring(0, strGroupList.Length - 1)
+        If strOUList.EndsWith(",") Then
+            strOUList = strOUList.Substring(0, strOUList.Length - 1)
         End If
-        Return strGroupList
+        Return strOUList
     End Function
 
     ''' <summary>
@@ -298,7 +298,7 @@ Module modFuncs
     ''' Returns 1 if the change was committed and 0 otherwise.
     ''' </summary>
     Public Function GroupAddUser(ByVal strGroup As String, ByVal strUser As String)
-        Dim strReturnVal As Integer = 0
+        Dim iReturnVal As Integer = 0
         Dim oGroupEntry As New DirectoryEntry("LDAP://" & frmMain.strDomain & "/" & strGroup)
         oGroupEntry.Properties("member").Add(strUser)
 
@@ -306,12 +306,12 @@ Module modFuncs
             ' The member change is only staged until this call writes it to the directory. Any
             ' failure here is swallowed and reported only through the 0 return.
             oGroupEntry.CommitChanges()
-            strReturnVal = 1
+            iReturnVal = 1
         Catch e As Exception
 
         End Try
         oGroupEntry.Dispose()
-        Return strReturnVal
+        Return iReturnVal
     End Function
 
     ''' <summary>
