@@ -28,13 +28,7 @@ Module modFuncs
         Dim oSearcher As New DirectorySearcher(oEntry)
         Dim result As SearchResult
         Dim results As SearchResultCollection
-        Dim counter As Integer = 0
-        Dim oData As Object
-        oData = New Object
-        Dim dcColumns(1) As DataColumn
-        Dim bSubFolders As Boolean
         Dim strGroupList As String = ""
-        bSubFolders = True
 
         oSearcher.PropertiesToLoad.Add("sAMAccountName")
         oSearcher.PropertiesToLoad.Add("member")
@@ -45,13 +39,11 @@ Module modFuncs
         strGroupList = ""
         Try
             results = oSearcher.FindAll()
-            counter = 0
             For Each result In results
                 Dim sName As String = result.Properties("sAMAccountName")(0)
                 ' If two groups share a name, the later result overwrites the earlier one.
                 frmMain.htGroup2DN(sName) = result.Properties("distinguishedName")(0)
                 strGroupList = strGroupList + sName + ","
-                counter = counter + 1
             Next 'result
             results.Dispose()
 
@@ -80,11 +72,6 @@ Module modFuncs
         Dim result As SearchResult
         Dim results As SearchResultCollection
         Dim counter As Integer = 0
-        Dim oData As Object
-        oData = New Object
-        Dim dcColumns(1) As DataColumn
-        Dim bSubFolders As Boolean
-        bSubFolders = True
         searchstring = ""
 
         ' With bUseEmail set, only users that have a mail attribute are listed. Computer objects
@@ -136,13 +123,7 @@ Module modFuncs
         Dim oSearcher As New DirectorySearcher(oEntry)
         Dim result As SearchResult
         Dim results As SearchResultCollection
-        Dim counter As Integer = 0
-        Dim oData As Object
-        oData = New Object
-        Dim dcColumns(1) As DataColumn
-        Dim bSubFolders As Boolean
         Dim strOUList As String = ""
-        bSubFolders = True
 
         oSearcher.PropertiesToLoad.Add("member")
         oSearcher.PropertiesToLoad.Add("distinguishedName")
