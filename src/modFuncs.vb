@@ -5,13 +5,8 @@ Module modFuncs
     ''' Moves frmMain.pbMain along for a loop of iMax steps, of which iCur is the current one.
     ''' </summary>
     Public Sub Progress(ByVal iMax As Integer, ByVal iCur As Integer)
-            frmMain.pbMain.Maximum = iMax
-            frmMain.pbMain.Value = iCur
-
-            ' On the last step the bar is set to its maximum.
-            If (iMax = iCur) Then
-                frmMain.pbMain.Value = iMax
-            End If
+        frmMain.pbMain.Maximum = iMax
+        frmMain.pbMain.Value = iCur
         frmMain.pbMain.Update()
         ' Processes pending messages so the bar repaints while the calling loop runs on the UI
         ' thread.
